@@ -1,0 +1,54 @@
+Imports System.Web.Services
+Imports System.Web.Services.Protocols
+Imports System.Configuration
+Imports Microsoft.Practices.EnterpriseLibrary.Data
+Imports System.Data.SqlClient
+Imports System.Random
+Imports System.Math
+
+
+<System.Web.Services.WebService(Namespace:="http://tempuri.org/")> _
+<System.Web.Services.WebServiceBinding(ConformsTo:=WsiProfiles.BasicProfile1_1)> _
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Public Class elementosParaConsultar
+    Inherits System.Web.Services.WebService
+
+    <WebMethod()> _
+    Public Function consultarElementos() As String
+        Dim dsRes As New DataSet
+        Dim db As Database
+        Dim dbCmd As Common.DbCommand
+        Dim dtResultados As New DataTable
+
+        Dim appread As New AppSettingsReader
+
+        ' Database name prefixed to ".dbo." in both statements below.
+        Dim accesoBDReplica As String = appread.GetValue("DBReplica", GetType(String))
+        Dim dbConfigReplica As String = "samm2008"
+        db = DatabaseFactory.CreateDatabase(dbConfigReplica)
+
+        dbCmd = db.GetSqlStringCommand("Select [codigoInventario] FROM " + accesoBDReplica + ".dbo.[doc_itemdocumento] where Enviar='True'")
+        dbCmd.CommandType = CommandType.Text
+        Try
+            dsRes = db.ExecuteDataSet(dbCmd)
+            ' Names each row element in the returned XML.
+            dsRes.Tables(0).TableName = "cat_catalogo"
+            dtResultados = dsRes.Tables(0)
+        Catch ex As Exception
+            ' Prefix shows callers which step failed.
+            Throw New Exception("replica-itemDoc" & ex.Message)
+        End Try
+        Try
+            ' Runs only after a successful read, since a failed read throws first. Clears the mark
+            ' on every row, not only those returned.
+            db.ExecuteNonQuery(CommandType.Text, "UPDATE " + accesoBDReplica + ".dbo.doc_itemdocumento set Enviar='False'")
+        Catch exRepitemDocUpt As Exception
+            Throw New Exception("replicaUPT-itemDoc" & exRepitemDocUpt.Message)
+        End Try
+
+        Dim resultados As String = dtResultados.DataSet.GetXml()
+        Return resultados
+    End Function
+
+
+End Class
