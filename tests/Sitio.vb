@@ -26,9 +26,35 @@ Public Class Sitio
         End Using
     End Function
 
+    ''' <summary>A browser session logged in through the start page as that user.</summary>
+    Public Shared Function f_nav_sesion(ByVal p_int_usuario As Integer) As Navegador
+        Dim nav As New Navegador
+        nav.f_str_abrir("inicio.aspx?usuario=" & p_int_usuario)
+        Return nav
+    End Function
+
     Public Shared Function f_str_post(ByVal p_str_ruta As String) As String
         Using wc As New WebClient
             Return wc.UploadString(Url & p_str_ruta, "")
         End Using
+    End Function
+End Class
+
+''' <summary>A WebClient that keeps its cookies, and so its ASP.NET session.</summary>
+Public Class Navegador
+    Inherits WebClient
+    Private ReadOnly m_ckc As New CookieContainer
+    Public Pagina As String
+
+    Protected Overrides Function GetWebRequest(ByVal address As Uri) As WebRequest
+        Dim req As HttpWebRequest = MyBase.GetWebRequest(address)
+        req.CookieContainer = m_ckc
+        Return req
+    End Function
+
+    Public Function f_str_abrir(ByVal p_str_ruta As String) As String
+        Encoding = Text.Encoding.UTF8
+        Pagina = DownloadString(Sitio.Url & p_str_ruta)
+        Return Pagina
     End Function
 End Class

@@ -1,0 +1,64 @@
+Imports System.Data.Common
+
+''' <summary>Document types; the ids are those of the schema's doc_tipoDocumento rows.</summary>
+Public Enum eTipoDocumento
+    Requisicion = 1
+    Salida = 2
+End Enum
+
+Namespace samm_datos
+
+    ' One class per table. New(id, id_usuario) loads a row; f_dtt<table><plural>(filter, order, fields, empresa)
+    ' returns rows of the table's view (registroBase.f_dtt_vista).
+
+    Public Class seg_usuario
+        Inherits registroBase
+        Public a_str_usuario, a_str_nombre, a_str_empresa As String
+        Public a_int_id_rol, a_int_id_tercero, a_int_id_sucursal As Integer
+        Public Sub New(ByVal p_int_id As Integer, ByVal p_int_id_usuario As Integer)
+            MyBase.New(p_int_id, p_int_id_usuario)
+        End Sub
+    End Class
+
+    Public Class tablas
+        ''' <summary>The audited tables (column tabla); True or False keeps only the multi-company ones or the others.</summary>
+        Public Shared Function f_dtt_tablas(ByVal p_tri_multiempresa As TriState) As DataTable
+            Dim str_filtro As String = If(p_tri_multiempresa = TriState.UseDefault, "", "multiempresa=" & If(p_tri_multiempresa = TriState.True, 1, 0))
+            Return registroBase.f_dtt_vista("tablas", str_filtro, "tabla", "", "")
+        End Function
+    End Class
+
+    Public Class doc_documento
+        Inherits registroBase
+        Public a_int_id_usuario_enUso As Integer
+        Public Sub New(ByVal p_int_id As Integer, ByVal p_int_id_usuario As Integer)
+            MyBase.New(p_int_id, p_int_id_usuario)
+        End Sub
+    End Class
+
+    Public Class doc_documento_requisicion
+        Inherits registroBase
+        Public a_int_id_tipodocumento, a_int_id_subtipoDocumento, a_int_id_estadoTipoDocumento As Integer
+        Public Sub New(ByVal p_int_id As Integer, ByVal p_int_id_usuario As Integer)
+            MyBase.New(p_int_id, p_int_id_usuario)
+        End Sub
+        Public Shared Function f_dttdoc_documento_requisiciones(ByVal p_str_filtro As String, ByVal p_str_orden As String, ByVal p_str_campos As String, ByVal p_str_empresa As String) As DataTable
+            Return f_dtt_vista("doc_documento_requisicion", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
+        End Function
+    End Class
+
+    Public Class doc_documento_salida
+        Public Shared Function f_dttdoc_documento_salidas(ByVal p_str_filtro As String, ByVal p_str_orden As String, ByVal p_str_campos As String, ByVal p_str_empresa As String) As DataTable
+            Return registroBase.f_dtt_vista("doc_documento_salida", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
+        End Function
+    End Class
+
+    Public Class cat_atributo
+        Inherits registroBase
+        Public a_str_atributo As String
+        Public Sub New(ByVal p_int_id As Integer, ByVal p_int_id_usuario As Integer)
+            MyBase.New(p_int_id, p_int_id_usuario)
+        End Sub
+    End Class
+
+End Namespace
