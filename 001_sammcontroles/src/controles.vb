@@ -9,7 +9,9 @@ Public Class controles_busquedaAvanzada
     Inherits CompositeControl
 
     Public Event seleccionar As EventHandler
-    Public a_str_tabla, a_str_filtros, a_str_filtroTemporal As String
+    Public Property a_str_tabla As String
+    Public Property a_str_filtros As String
+    Public Property a_str_filtroTemporal As String
     Private ReadOnly m_drp As New DropDownList With {.ID = "drp", .AutoPostBack = True}
 
     Public Property ValorSeleccionado As Integer
