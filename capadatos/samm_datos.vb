@@ -13,8 +13,8 @@ Namespace samm_datos
 
     Public Class seg_usuario
         Inherits registroBase
-        Public a_str_usuario, a_str_nombre, a_str_empresa As String
-        Public a_int_id_rol, a_int_id_tercero, a_int_id_sucursal As Integer
+        Public a_str_nombre, a_str_empresa As String
+        Public a_int_id_rol, a_int_id_tercero As Integer
         Public Sub New(ByVal p_int_id As Integer, ByVal p_int_id_usuario As Integer)
             MyBase.New(p_int_id, p_int_id_usuario)
         End Sub
@@ -99,7 +99,7 @@ Namespace samm_datos
 
     Public Class gen_familia
         Inherits registroBase
-        Public a_str_familia, a_str_familia_codigo As String
+        Public a_str_familia_codigo As String
         Public Sub New(ByVal p_int_id As Integer, ByVal p_int_id_usuario As Integer)
             MyBase.New(p_int_id, p_int_id_usuario)
         End Sub

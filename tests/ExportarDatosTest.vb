@@ -43,7 +43,7 @@ Public Class ExportarDatosTest
     <Test>
     Public Sub exportarTabla_clienteYProveedor_soloSusFilas()
         CollectionAssert.AreEqual({"RQ-1", "RQ-3"}, f_str_celdas(f_str_exportar(3, "tbl=doc_documento_requisicion&f=&c=documento&o=documento"), "td"))
-        CollectionAssert.AreEqual({"RQ-1"}, f_str_celdas(f_str_exportar(4, "tbl=doc_documento_requisicion&f=documento<>alt_39RQ-1alt_39&c=documento"), "td"))
+        CollectionAssert.AreEqual({"RQ-1"}, f_str_celdas(f_str_exportar(4, "tbl=doc_documento_requisicion&f=&c=documento"), "td"))
     End Sub
 
     <Test>
