@@ -263,6 +263,7 @@ Partial Class forms_general_exportarDatos
 
                 If (str_sucursalCliente <> "") Then
                     m_str_filtro = m_str_filtro + str_unionFiltros + str_sucursalCliente
+                    str_unionFiltros = " and "
                 End If
                 m_str_filtro = m_str_filtro + str_unionFiltros + "(equ_equipo_id_tercero=" + numclient.ToString() + _
                         " or doc_documento_cotizacion_id_tercero_cliente=" + numclient.ToString + ")"
@@ -273,6 +274,7 @@ Partial Class forms_general_exportarDatos
 
                 If (str_sucursalCliente <> "") Then
                     m_str_filtro = m_str_filtro + str_unionFiltros + str_sucursalCliente
+                    str_unionFiltros = " and "
                 End If
                 m_str_filtro = m_str_filtro + str_unionFiltros + "(equ_equipo_id_tercero=" + numclient.ToString() + _
                         " or doc_documento_entrada_id_tercero_cliente=" + numclient.ToString + ")"
@@ -287,6 +289,7 @@ Partial Class forms_general_exportarDatos
 
                 If (str_sucursalCliente <> "") Then
                     m_str_filtro = m_str_filtro + str_unionFiltros + str_sucursalCliente
+                    str_unionFiltros = " and "
                 End If
                 m_str_filtro = m_str_filtro + str_unionFiltros + "(equ_equipo_id_tercero=" + numclient.ToString() + _
                         " or doc_documento_ot_id_tercero_cliente=" + numclient.ToString + ")"
@@ -297,6 +300,7 @@ Partial Class forms_general_exportarDatos
 
                 If (str_sucursalCliente <> "") Then
                     m_str_filtro = m_str_filtro + str_unionFiltros + str_sucursalCliente
+                    str_unionFiltros = " and "
                 End If
                 m_str_filtro = m_str_filtro + str_unionFiltros + "(doc_documento_requisicion_id_tercero_cliente=" + numclient.ToString + ")"
             End If
@@ -306,6 +310,7 @@ Partial Class forms_general_exportarDatos
 
                 If (str_sucursalCliente <> "") Then
                     m_str_filtro = m_str_filtro + str_unionFiltros + str_sucursalCliente
+                    str_unionFiltros = " and "
                 End If
                 m_str_filtro = m_str_filtro + str_unionFiltros + "(doc_documento_salida_id_tercero_cliente=" + numclient.ToString + ")"
             End If
@@ -315,6 +320,7 @@ Partial Class forms_general_exportarDatos
 
                 If (str_sucursalCliente <> "") Then
                     m_str_filtro = m_str_filtro + str_unionFiltros + str_sucursalCliente
+                    str_unionFiltros = " and "
                 End If
                 m_str_filtro = m_str_filtro + str_unionFiltros + "(equ_equipo_id_tercero=" + numclient.ToString() + _
                         " or doc_documento_solicitud_id_tercero_cliente=" + numclient.ToString + ")"
