@@ -43,12 +43,12 @@ Public Class ComponentesTest
         StringAssert.DoesNotContain("Oculto", nav.Pagina)
         StringAssert.Contains("<option selected=""selected"" value=""0"">Seleccione...</option>", nav.Pagina)
 
-        nav.f_str_enviar("cmp$grvAtributos$ctl02$drp", "2", "cmp$grvAtributos$ctl03$txt_valor_desde", "40", "cmp$grvAtributos$ctl03$txt_valor_hasta", "20", "cmp$btiAceptar", "")
+        nav.f_str_enviar("cmp$grvAtributos$ctl02$drp", "1", "cmp$grvAtributos$ctl03$txt_valor_desde", "20", "cmp$grvAtributos$ctl03$txt_valor_hasta", "60", "cmp$btiAceptar", "")
         Dim str_partes As String() = nav.f_str_texto("lbl_aceptar").Split("@"c)
         Dim mtc As Match = Regex.Match(str_partes(0), "^filtroAvanzado: id in \(([\d,]+)\)$")
         Assert.IsTrue(mtc.Success, str_partes(0))
-        CollectionAssert.AreEquivalent({"2", "3"}, mtc.Groups(1).Value.Split(","c).Distinct())
-        Assert.AreEqual("Color = 2,Potencia > 40,Potencia < 20", str_partes(1))
+        CollectionAssert.AreEquivalent({"1", "2"}, mtc.Groups(1).Value.Split(","c).Distinct())
+        Assert.AreEqual("Color = 1,Potencia > 20,Potencia < 60", str_partes(1))
     End Sub
 
     <Test>
@@ -59,7 +59,7 @@ Public Class ComponentesTest
 
         nav = f_nav_buscador()
         nav.f_str_enviar("__EVENTTARGET", "cmp$bus_modeloEquipo$drp", "cmp$bus_modeloEquipo$drp", "1")
-        nav.f_str_enviar("cmp$grvAtributos$ctl03$txt_valor_desde", "1000", "cmp$btiAceptar", "")
+        nav.f_str_enviar("cmp$busMarca$drp", "1", "cmp$grvAtributos$ctl03$txt_valor_desde", "1000", "cmp$btiAceptar", "")
         Assert.AreEqual("No se encontro resultados del filtro", nav.f_str_texto("cmp_lbl_mensaje"))
         Assert.AreEqual("", nav.f_str_texto("lbl_aceptar"))
     End Sub

@@ -78,7 +78,7 @@ Public Class EntregarRequisicionTest
     Public Sub aceptar_rechazaSinGuardar()
         Sitio.f_str_sql("update doc_documento set id_subtipoDocumento=3 where id=100;")
         Dim nav As Navegador = f_nav_entrega()
-        nav.f_str_enviar("cmp$grd_entrega$ctl02$txt_entrega", "7", "cmp$bti_aceptar", "")
+        nav.f_str_enviar("cmp$grd_entrega$ctl02$txt_entrega", "", "cmp$grd_entrega$ctl03$txt_entrega", "3.4", "cmp$bti_aceptar", "")
         StringAssert.Contains("input-error", nav.Pagina)
         StringAssert.Contains("La entrega supera la cantidad planeada", nav.Pagina)
 
@@ -86,8 +86,9 @@ Public Class EntregarRequisicionTest
         nav = f_nav_entrega()
         nav.f_str_enviar("cmp$grd_entrega$ctl02$txt_entrega", "1", "cmp$bti_aceptar", "")
         Assert.AreEqual("El documento está en uso por: Ana", nav.f_str_texto("cmp_lbl_mensaje"))
+        Assert.AreEqual("2", Sitio.f_str_sql("select id_usuario_enUso from doc_documento where id=100;"))
 
-        Sitio.f_str_sql("update doc_documento set id_estadoTipoDocumento=2 where id=100;")
+        Sitio.f_str_sql("update doc_documento set id_estadoTipoDocumento=2, id_usuario_enUso=0 where id=100;")
         nav = f_nav_entrega()
         nav.f_str_enviar("cmp$grd_entrega$ctl02$txt_entrega", "1", "cmp$bti_aceptar", "")
         Assert.AreEqual("La requisición está cerrada", nav.f_str_texto("cmp_lbl_mensaje"))

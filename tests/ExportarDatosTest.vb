@@ -44,6 +44,8 @@ Public Class ExportarDatosTest
     Public Sub exportarTabla_clienteYProveedor_soloSusFilas()
         CollectionAssert.AreEqual({"RQ-1", "RQ-3"}, f_str_celdas(f_str_exportar(3, "tbl=doc_documento_requisicion&f=&c=documento&o=documento"), "td"))
         CollectionAssert.AreEqual({"RQ-1"}, f_str_celdas(f_str_exportar(4, "tbl=doc_documento_requisicion&f=&c=documento"), "td"))
+        CollectionAssert.AreEqual({"RQ-1"}, f_str_celdas(f_str_exportar(3, "tbl=doc_documento_requisicion&f=documento=alt_39RQ-2alt_39 or documento=alt_39RQ-1alt_39&c=documento"), "td"))
+        CollectionAssert.IsEmpty(f_str_celdas(f_str_exportar(4, "tbl=doc_documento_requisicion&f=observaciones=alt_39dosalt_39&c=documento"), "td"))
         Sitio.f_str_sql("insert into seg_usuario(id,empresa,usuario,nombre,id_rol,id_tercero,id_sucursal) values (5,'1','suc','Sucursal',3,7,5);" &
             "update doc_documento set id_sucursal=5 where id in (1,2);")
         CollectionAssert.AreEqual({"RQ-1"}, f_str_celdas(f_str_exportar(5, "tbl=doc_documento_requisicion&f=&c=documento&o=documento"), "td"))

@@ -293,19 +293,19 @@ Public Class controles_doc_pop_entregarRequisicion
 
     
     Protected Sub bti_aceptar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_aceptar.Click
-        ' The over-delivery check runs only when the subtype flag was true. CInt throws on
-        ' non-numeric text and rounds decimals.
+        ' The over-delivery check runs only when the subtype flag was true. An empty or non-numeric
+        ' box counts as 0, as in f_dtt_datosTabla, and decimals are compared as typed.
         If valorBooleano Then
             For Each grd_fila As GridViewRow In grd_entrega.Rows
                 Dim obj_entrega As TextBox = grd_fila.FindControl("txt_entrega")
                 Dim obj_ejecutado As Label = grd_fila.FindControl("lbl_ejecutado")
                 Dim obj_cantidadPlaneado As Label = grd_fila.FindControl("lbl_cantidadPlaneado")
                 'validaciones de entrega mayor
-                If (CInt(obj_entrega.Text) > 0) Then
-                    Dim sumaTotal As Integer = CInt(obj_entrega.Text) + CInt(obj_ejecutado.Text)
+                If (IsNumeric(obj_entrega.Text) AndAlso CDec(obj_entrega.Text) > 0) Then
+                    Dim sumaTotal As Decimal = CDec(obj_entrega.Text) + CDec(obj_ejecutado.Text)
                     ' For example, delivering 4 with 3 already executed against 6 planned gives 7,
                     ' which exceeds 6 and is rejected.
-                    If sumaTotal > CInt(obj_cantidadPlaneado.Text) Then
+                    If sumaTotal > CDec(obj_cantidadPlaneado.Text) Then
                         obj_entrega.CssClass &= " input-error"
                         Dim script As String = "document.getElementById('" + lbl_entregasNegativas.ClientID + "').style.display = 'block';"
                         ScriptManager.RegisterStartupScript(Me, Me.GetType(), "HideLabel", script, True)
@@ -343,7 +343,7 @@ Public Class controles_doc_pop_entregarRequisicion
 
         End If
         ' Runs on every path that passes the over-delivery check, whether the save succeeded or
-        ' not.
+        ' not; it leaves alone a lock that another user holds.
         s_desasignar()
 
     End Sub
@@ -370,11 +370,12 @@ Public Class controles_doc_pop_entregarRequisicion
     End Function
 
     ''' <summary>
-    ''' Writes 0 to the in-use user of the document when a record id is set.
+    ''' Writes 0 to the in-use user of the document when a record id is set and the current user holds it.
     ''' </summary>
     Public Sub s_desasignar()
         If a_int_idRegistro <> 0 Then
             Dim objDoc As New samm_datos.doc_documento(a_int_idRegistro, f_int_usuarioActual)
+            If objDoc.a_int_id_usuario_enUso <> f_int_usuarioActual Then Return
             objDoc.a_int_id_usuario_enUso = 0
             objDoc.f_strActualizar(Nothing)
         End If

@@ -40,8 +40,15 @@ Public Class elementosParaConsultar
         End Try
         Try
             ' Runs only after a successful read, since a failed read throws first. Clears the mark
-            ' on every row, not only those returned.
-            db.ExecuteNonQuery(CommandType.Text, "UPDATE " + accesoBDReplica + ".dbo.doc_itemdocumento set Enviar='False'")
+            ' only on the codes returned, so a row marked after the read keeps it for the next call.
+            For Each dtr As DataRow In dtResultados.Rows
+                dbCmd = db.GetSqlStringCommand("UPDATE " + accesoBDReplica + ".dbo.doc_itemdocumento set Enviar='False' where Enviar='True' and codigoInventario=@codigo")
+                Dim prm As Common.DbParameter = dbCmd.CreateParameter()
+                prm.ParameterName = "@codigo"
+                prm.Value = dtr("codigoInventario")
+                dbCmd.Parameters.Add(prm)
+                db.ExecuteNonQuery(dbCmd)
+            Next
         Catch exRepitemDocUpt As Exception
             Throw New Exception("replicaUPT-itemDoc" & exRepitemDocUpt.Message)
         End Try

@@ -147,7 +147,7 @@ Partial Class controles_equ_pop_buscarXatributos
         str_and_texto_or = ""
 
         ' Attribute conditions are joined with OR, so an equipment matching any single condition
-        ' is returned.
+        ' is returned; a lower and an upper bound of one attribute are joined with AND.
         For Each gvr_fila As GridViewRow In grvAtributos.Rows
             lbl_tipoAtributo = CType(gvr_fila.FindControl("lbl_1"), Label)
             lbl_atributo = CType(gvr_fila.FindControl("lbl"), Label)
@@ -165,7 +165,7 @@ Partial Class controles_equ_pop_buscarXatributos
 
                     'tomo el valor de la fecha hasta
                     If fec_costoHasta.Texto <> "" Then
-                        str_and_texto_or = str_and_texto_or & " or (id_atributo= " & CInt(lbl_atributo.Text) & " and equipoAtributo<='" & fec_costoHasta.FechaSeleccionada & "')"
+                        str_and_texto_or = str_and_texto_or & If(fec_costoDesde.Texto <> "", " and", " or") & " (id_atributo= " & CInt(lbl_atributo.Text) & " and equipoAtributo<='" & fec_costoHasta.FechaSeleccionada & "')"
                         dtw_atributo = New samm_datos.cat_atributo(lbl_atributo.Text, samm_web.web.f_int_usuarioActual)
                         str_and_texto = str_and_texto & "," & dtw_atributo.a_str_atributo & " < " & fec_costoHasta.FechaSeleccionada
 
@@ -196,7 +196,7 @@ Partial Class controles_equ_pop_buscarXatributos
                     End If
 
                     If txt_valorHasta.Text <> "" AndAlso IsNumeric(txt_valorHasta.Text) Then
-                        str_and_texto_or = str_and_texto_or & " or ( id_atributo= " & CInt(lbl_atributo.Text) & " and cast(equipoAtributo as int)<=" & CDbl(txt_valorHasta.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
+                        str_and_texto_or = str_and_texto_or & If(txt_valorDesde.Text <> "" AndAlso IsNumeric(txt_valorDesde.Text), " and", " or") & " ( id_atributo= " & CInt(lbl_atributo.Text) & " and cast(equipoAtributo as int)<=" & CDbl(txt_valorHasta.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                         dtw_atributo = New samm_datos.cat_atributo(lbl_atributo.Text, samm_web.web.f_int_usuarioActual)
                         str_and_texto = str_and_texto & "," & dtw_atributo.a_str_atributo & " < " & txt_valorHasta.Text
 
@@ -229,6 +229,8 @@ Partial Class controles_equ_pop_buscarXatributos
         If str_id_equipos <> "" Then
             ' Substring(1) drops the leading comma of the id list.
             str_filtro = str_filtro & "and id in (" & str_id_equipos.Substring(1) & ")"
+        ElseIf str_and_texto_or <> "" Then
+            str_filtro = ""
         End If
 
         'si hay filtro en el formulario
@@ -240,7 +242,8 @@ Partial Class controles_equ_pop_buscarXatributos
             ' X@False", split by the host form.
             OnAceptar(New System.Web.UI.WebControls.CommandEventArgs("filtroAvanzado", str_filtro & "@" & str_and_texto.Substring(1) & "@" & chb_combinarBusquedaFormulario.Checked))
         Else
-            ' Reached when neither brand, family nor any matching equipment produced a condition.
+            ' Reached when neither brand, family nor any matching equipment produced a condition, or
+            ' when the attribute conditions match no equipment.
             lbl_mensaje.Text = "No se encontro resultados del filtro"
         End If
 

@@ -13,18 +13,19 @@ Partial Class forms_general_exportarDatos
     Private m_str_orden As String = ""
 
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
-        m_str_filtro = Request.QueryString("f").Replace("alt_39", "'").Replace("alt_491", "'%").Replace("alt_492", "%'")
+        m_str_filtro = f_str_sqlSeguro(Request.QueryString("f").Replace("alt_39", "'").Replace("alt_491", "'%").Replace("alt_492", "%'"))
+        If (m_str_filtro <> "") Then m_str_filtro = "(" + m_str_filtro + ")"
         m_str_tabla = Request.QueryString("tbl")
 
         Call s_establecerFiltroParaCliente()
         Call s_establecerFiltroParaProveedor()
 
         If Request.QueryString("c") <> "" Then
-            m_str_campos = Request.QueryString("c")
+            m_str_campos = f_str_sqlSeguro(Request.QueryString("c"))
         End If
 
         If Request.QueryString("o") <> "" Then
-            m_str_orden = Request.QueryString("o")
+            m_str_orden = f_str_sqlSeguro(Request.QueryString("o"))
         End If
 
         If Not Request.QueryString.Get("au") Is Nothing Then
@@ -80,7 +81,7 @@ Partial Class forms_general_exportarDatos
         Dim dtt_auditoriaDescendente As DataTable = Nothing
         Dim desc As String = ""
 
-        If Request.QueryString("desc") Is Nothing AndAlso Request.QueryString("au") <> "desc" Then
+        If Not Request.QueryString("desc") Is Nothing AndAlso Request.QueryString("au") <> "desc" Then
             desc = Request.QueryString("desc")
         End If
 
@@ -354,15 +355,15 @@ Partial Class forms_general_exportarDatos
             End If
 
             If (m_str_tabla = "doc_documento_ordencompra") Then
-                m_str_filtro = "doc_documento_ordencompra_id_tercero_proveedor=" + numprov.ToString
+                m_str_filtro = m_str_filtro + str_unionFiltros + "doc_documento_ordencompra_id_tercero_proveedor=" + numprov.ToString
             End If
 
             If (m_str_tabla = "doc_documento_requisicion") Then
-                m_str_filtro = "doc_documento_requisicion_id_tercero_proveedor=" + numprov.ToString
+                m_str_filtro = m_str_filtro + str_unionFiltros + "doc_documento_requisicion_id_tercero_proveedor=" + numprov.ToString
             End If
 
             If (m_str_tabla = "doc_documento_salida") Then
-                m_str_filtro = "doc_documento_salida_id_tercero_proveedor=" + numprov.ToString
+                m_str_filtro = m_str_filtro + str_unionFiltros + "doc_documento_salida_id_tercero_proveedor=" + numprov.ToString
             End If
 
             If (m_str_tabla = "doc_documento_solicitud") Then
@@ -375,5 +376,36 @@ Partial Class forms_general_exportarDatos
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' Rebuilds filter, field or order text from the query string out of names, which it brackets, the words
+    ''' below, quoted literals, numbers, operators and balanced parentheses, none right after a name; anything else,
+    ''' such as ";", a comment or a function call, throws. So the text stays one expression, and what is
+    ''' appended after it in parentheses holds.
+    ''' </summary>
+    Private Shared Function f_str_sqlSeguro(ByVal p_str_sql As String) As String
+        Dim str_resultado As String = ""
+        Dim int_posicion As Integer = 0
+        Dim int_nivel As Integer = 0
+        Dim bol_nombre As Boolean = False
+        For Each mtc As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(p_str_sql, "\s+|'(?:[^']|'')*'|\d+(?:\.\d+)?|\[[\w.]+\]|\w+|<>|!=|<=|>=|[=<>(),*-]")
+            If mtc.Index <> int_posicion OrElse (mtc.Value = "(" AndAlso bol_nombre) Then Exit For
+            int_posicion += mtc.Length
+            If mtc.Value.Trim() = "" Then Continue For
+            Dim str_token As String = mtc.Value
+            If str_token = "(" Then int_nivel += 1
+            If str_token = ")" Then int_nivel -= 1
+            If int_nivel < 0 Then Exit For
+            bol_nombre = Char.IsLetter(str_token(0)) OrElse str_token(0) = "_" OrElse str_token(0) = "["
+            If bol_nombre AndAlso {"and", "or", "not", "like", "is", "null", "in", "between", "asc", "desc"}.Contains(str_token.ToLower()) Then
+                bol_nombre = False
+            ElseIf bol_nombre AndAlso str_token(0) <> "[" Then
+                str_token = "[" + str_token + "]"
+            End If
+            str_resultado = str_resultado + " " + str_token
+        Next
+        If (int_posicion <> p_str_sql.Length OrElse int_nivel <> 0) Then Throw New ArgumentException(p_str_sql)
+        Return str_resultado.Trim()
+    End Function
 
 End Class
