@@ -11,14 +11,14 @@ PORT=${SAMM_PORT:-8080}
 export MONO_IOMAP=all
 
 build() {
-  dotnet build 003_part/src/App.vbproj -nologo -v q -clp:ErrorsOnly
+  dotnet build App/App.vbproj -nologo -v q -clp:ErrorsOnly
   rm -rf "$SITE/bin" && mkdir -p "$SITE/bin" "$SITE/App_Data" "$SITE/tmp"
-  cp 003_part/src/bin/Debug/*.dll "$SITE/bin/"
-  cp 003_part/src/Web.config $(ls */src/*.as[pcm]x) "$SITE/"
+  cp App/bin/Debug/*.dll "$SITE/bin/"
+  cp App/Web.config App/*.as[pcm]x samm*/*.as[pcm]x "$SITE/"
 }
 
 serve() {
-  [ -f "$SITE/App_Data/samm.db" ] || sqlite3 "$SITE/App_Data/samm.db" < 003_part/src/schema.sql
+  [ -f "$SITE/App_Data/samm.db" ] || sqlite3 "$SITE/App_Data/samm.db" < App/schema.sql
   cat > "$SITE/nginx.conf" <<CONF
 daemon off; pid $SITE/tmp/nginx.pid; error_log $SITE/tmp/nginx.log;
 events {}
