@@ -53,8 +53,7 @@ Public Class elementosParaConsultar
             Throw New Exception("replicaUPT-itemDoc" & exRepitemDocUpt.Message)
         End Try
 
-        Dim resultados As String = dtResultados.DataSet.GetXml()
-        Return resultados
+        Return dtResultados.DataSet.GetXml()
     End Function
 
 

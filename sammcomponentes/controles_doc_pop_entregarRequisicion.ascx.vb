@@ -5,7 +5,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Pop-up control that delivers the items of a requisition; while saving it takes the document's
-''' in-use lock through f_str_verficarUsuario and clears it again in s_desasignar.
+''' in-use lock through f_str_verificarUsuario and clears it again in s_desasignar.
 ''' </summary>
 Public Class controles_doc_pop_entregarRequisicion
     Inherits Componente
@@ -38,12 +38,12 @@ Public Class controles_doc_pop_entregarRequisicion
     ''' Kept in ViewState because it is computed while loading items but read again on the accept
     ''' postback. When true, rows cannot be delivered above the planned quantity.
     ''' </summary>
-    Public Property valorBooleano As Boolean
+    Public Property a_bln_entregasNegativas As Boolean
         Get
-            Return ViewState("valorBooleano")
+            Return ViewState("a_bln_entregasNegativas")
         End Get
         Set(value As Boolean)
-            ViewState("valorBooleano") = value
+            ViewState("a_bln_entregasNegativas") = value
         End Set
     End Property
 #End Region
@@ -207,17 +207,17 @@ Public Class controles_doc_pop_entregarRequisicion
                 ' obtener si se validan las entregas si va a ser un documento entrega
                 Dim obj_requisicion As New samm_datos.doc_documento_requisicion(a_int_idRegistro, f_int_usuarioActual)
 
-                ' valorBooleano is recalculated only for requisitions; otherwise it keeps the
+                ' a_bln_entregasNegativas is recalculated only for requisitions; otherwise it keeps the
                 ' value left in ViewState.
                 If obj_requisicion.a_int_id_tipodocumento = eTipoDocumento.Requisicion Then
                     Dim objSubtDoc = New samm_datos.doc_subtipoDocumento(obj_requisicion.a_int_id_subtipoDocumento, f_int_usuarioActual)
                     Dim isResultBoolean As Boolean = False
-                    valorBooleano = False
+                    a_bln_entregasNegativas = False
 
                     ' --- Usar reflexión para acceder a la propiedad ---
                     Dim tipo As Type = objSubtDoc.[GetType]()
                     ' The flag is looked up by name, first as a public or non-public property,
-                    ' then as a field. If it is missing or not a Boolean, valorBooleano stays
+                    ' then as a field. If it is missing or not a Boolean, a_bln_entregasNegativas stays
                     ' False.
                     Dim propiedad As PropertyInfo = tipo.GetProperty("a_bol_entregasNegativas", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance)
 
@@ -226,7 +226,7 @@ Public Class controles_doc_pop_entregarRequisicion
                         Dim valor As Object = propiedad.GetValue(objSubtDoc, Nothing)
                         ' Verifica si es un valor booleano
                         If valor IsNot Nothing AndAlso TypeOf valor Is Boolean Then
-                            valorBooleano = CBool(valor)
+                            a_bln_entregasNegativas = CBool(valor)
                             isResultBoolean = True
                         End If
                     End If
@@ -237,13 +237,13 @@ Public Class controles_doc_pop_entregarRequisicion
                         If campo IsNot Nothing Then
                             Dim valor As Object = campo.GetValue(objSubtDoc)
                             If valor IsNot Nothing AndAlso TypeOf valor Is Boolean Then
-                                valorBooleano = CBool(valor)
+                                a_bln_entregasNegativas = CBool(valor)
                                 isResultBoolean = True
                             End If
                         End If
                     End If
 
-                    ' Ahora valorBooleano contiene el valor de la propiedad o campo, o False si no existe.
+                    ' Ahora a_bln_entregasNegativas contiene el valor de la propiedad o campo, o False si no existe.
                 End If
                 grd_entrega.DataSource = dtt_datos
                 grd_entrega.DataBind()
@@ -295,7 +295,7 @@ Public Class controles_doc_pop_entregarRequisicion
     Protected Sub bti_aceptar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_aceptar.Click
         ' The over-delivery check runs only when the subtype flag was true. An empty or non-numeric
         ' box counts as 0, as in f_dtt_datosTabla, and decimals are compared as typed.
-        If valorBooleano Then
+        If a_bln_entregasNegativas Then
             For Each grd_fila As GridViewRow In grd_entrega.Rows
                 Dim obj_entrega As TextBox = grd_fila.FindControl("txt_entrega")
                 Dim obj_ejecutado As Label = grd_fila.FindControl("lbl_ejecutado")
@@ -321,7 +321,7 @@ Public Class controles_doc_pop_entregarRequisicion
         ' The lock must be held or free, and the requisition must not be in state CER before
         ' delivering.
         If a_int_idRegistro <> 0 Then
-            lbl_mensaje.Text = f_str_verficarUsuario()
+            lbl_mensaje.Text = f_str_verificarUsuario()
             If lbl_mensaje.Text = "" Then
                 Dim objDoc As New samm_datos.doc_documento_requisicion(a_int_idRegistro, f_int_usuarioActual)
                 If objDoc.a_int_id_estadoTipoDocumento <> samm_logica.Documento.f_int_estadoDocumento("CER", eTipoDocumento.Requisicion, f_str_empresaActual("doc_estadoTipoDocumento")) Then
@@ -353,7 +353,7 @@ Public Class controles_doc_pop_entregarRequisicion
     ''' otherwise returns a message naming the holder. An empty result means the caller may
     ''' continue.
     ''' </summary>
-    Private Function f_str_verficarUsuario() As String
+    Private Function f_str_verificarUsuario() As String
         Dim objDoc As New samm_datos.doc_documento(a_int_idRegistro, f_int_usuarioActual)
 
         If objDoc.a_int_id_usuario_enUso = 0 Then
@@ -434,16 +434,16 @@ Public Class controles_doc_pop_entregarRequisicion
                 txt.Attributes("onkeypress") = "javascript:return pulsaNumero(event,this.id,false,false,'" & Globalization.CultureInfo.CurrentCulture().NumberFormat.CurrencyDecimalSeparator & "');"
             End If
             ' Controlar permite entregas negativas
-            If valorBooleano Then
+            If a_bln_entregasNegativas Then
 
                 ' Buscar el label de cantidad ejecutada en la fila actual
                 Dim lblEjecutado As Label = CType(e.Row.FindControl("lbl_ejecutado"), Label)
 
                 ' Verificar si se encontró el label de la cantidad ejecutada
                 ' Parsear cantidades
-                Dim cantidadEjecutadaTemporal As Double = 0
+                Dim cantidadEjecutada As Double = 0
                 If lblEjecutado IsNot Nothing Then
-                    Double.TryParse(lblEjecutado.Text.Trim(), cantidadEjecutadaTemporal)
+                    Double.TryParse(lblEjecutado.Text.Trim(), cantidadEjecutada)
                 End If
 
                 Dim lblRequisicion As Label = CType(e.Row.FindControl("lbl_cantidadPlaneado"), Label)
@@ -456,12 +456,12 @@ Public Class controles_doc_pop_entregarRequisicion
                 Dim txtEntrega As TextBox = CType(e.Row.FindControl("txt_entrega"), TextBox)
                 If txtEntrega IsNot Nothing Then
                     ' Rows already fully executed can't be edited, e.g. 5 executed of 5 planned.
-                    If (cantidadEjecutadaTemporal >= cantidadRequerida) Then
+                    If (cantidadEjecutada >= cantidadRequerida) Then
                         txtEntrega.Enabled = False
                     End If
                     ' The quantities are concatenated using the current culture, so 2.5 is written
                     ' as "2,5" where the separator is a comma.
-                    txtEntrega.Attributes("oninput") = "validarEntrega(this, '" & cantidadRequerida & "', '" & cantidadEjecutadaTemporal & "', '" & lbl_entregasNegativas.ClientID & "');"
+                    txtEntrega.Attributes("oninput") = "validarEntrega(this, '" & cantidadRequerida & "', '" & cantidadEjecutada & "', '" & lbl_entregasNegativas.ClientID & "');"
                 End If
             End If
 

@@ -39,10 +39,8 @@ Partial Class controles_equ_pop_buscarXatributos
         Dim gvr_fila As GridViewRow
         Dim dtt_atributos As DataTable
         Dim str_filtro As String
-        Dim grv_temp As GridView
 
 
-        grv_temp = grvAtributos
         dtt_atributos = New DataTable
         str_filtro = String.Empty
 
@@ -65,13 +63,12 @@ Partial Class controles_equ_pop_buscarXatributos
                             " and active = 1", "", "distinct id_atributo as 'id',[cat_atributo_id_tipoAtributo] as 'id_tipoAtributo',cat_atributo_atributo as 'atributo'", samm_web.web.f_str_empresaActual("cat_catalogo_equipo_atributo"))
 
             'enlazar grid con atributos
-            grv_temp.DataSource = dtt_atributos
-            grv_temp.DataBind()
+            grvAtributos.DataSource = dtt_atributos
+            grvAtributos.DataBind()
         Else
-            grv_temp.DataSource = dtt_atributos
-            grv_temp.DataBind()
+            grvAtributos.DataSource = dtt_atributos
+            grvAtributos.DataBind()
         End If
-        grv_temp = Nothing
 
         'enlazar los dropdowns
         'obtener todas las opciones de atributo
@@ -111,8 +108,8 @@ Partial Class controles_equ_pop_buscarXatributos
     ''' </summary>
     Public Sub s_capturaFiltro()
         Dim drp_atributoOpcion As DropDownList
-        Dim fec_costoDesde As samm_controles.controles_general_fechaAvanzada
-        Dim fec_costoHasta As samm_controles.controles_general_fechaAvanzada
+        Dim fec_valorDesde As samm_controles.controles_general_fechaAvanzada
+        Dim fec_valorHasta As samm_controles.controles_general_fechaAvanzada
         Dim lbl_tipoAtributo As Label
         Dim lbl_atributo As Label
         Dim dtw_atributo As cat_atributo
@@ -121,7 +118,7 @@ Partial Class controles_equ_pop_buscarXatributos
         Dim str_and_texto_or As String = ""
         Dim txt_valorDesde As TextBox
         Dim txt_valorHasta As TextBox
-        Dim dtw_equipo As gen_familia
+        Dim dtw_familia As gen_familia
         Dim str_id_equipos As String
         Dim dtr_fila As DataRow
         Dim dtt_equipos As DataTable
@@ -135,11 +132,11 @@ Partial Class controles_equ_pop_buscarXatributos
 
         'obtener familia seleccionada    
         If busFamilia.ValorSeleccionado > 0 Then
-            dtw_equipo = New gen_familia(busFamilia.ValorSeleccionado, samm_web.web.f_int_usuarioActual)
+            dtw_familia = New gen_familia(busFamilia.ValorSeleccionado, samm_web.web.f_int_usuarioActual)
             ' Prefix match on the family code also takes in child families, e.g. code "01" matches
             ' "01" and "0105".
-            str_filtro = str_filtro & "and [cat_catalogo_equipo_id_familia]  in (select id from gen_familia where familia_codigo like '" & dtw_equipo.a_str_familia_codigo & "%' and active=1)"
-            str_and_texto = str_and_texto & "," & Resources.res_metadata.gen_familia_familia & " " & Resources.res_etiquetas.contiene & " '" & dtw_equipo.a_str_familia_codigo & "'"
+            str_filtro = str_filtro & "and [cat_catalogo_equipo_id_familia]  in (select id from gen_familia where familia_codigo like '" & dtw_familia.a_str_familia_codigo & "%' and active=1)"
+            str_and_texto = str_and_texto & "," & Resources.res_metadata.gen_familia_familia & " " & Resources.res_etiquetas.contiene & " '" & dtw_familia.a_str_familia_codigo & "'"
         End If
 
         'obtener los atributos del grid
@@ -154,20 +151,20 @@ Partial Class controles_equ_pop_buscarXatributos
             Select Case lbl_tipoAtributo.Text
 
                 Case samm_datos.cat_tipoAtributo.enumTipoAtributo.Fecha 'fechas
-                    fec_costoDesde = CType(gvr_fila.FindControl("fec_desde"), samm_controles.controles_general_fechaAvanzada)
-                    fec_costoHasta = CType(gvr_fila.FindControl("fec_hasta"), samm_controles.controles_general_fechaAvanzada)
+                    fec_valorDesde = CType(gvr_fila.FindControl("fec_desde"), samm_controles.controles_general_fechaAvanzada)
+                    fec_valorHasta = CType(gvr_fila.FindControl("fec_hasta"), samm_controles.controles_general_fechaAvanzada)
                     'tomo el valor de la fecha desde
-                    If fec_costoDesde.Texto <> "" Then
-                        str_and_texto_or = str_and_texto_or & " or (id_atributo= " & CInt(lbl_atributo.Text) & " and equipoAtributo>='" & fec_costoDesde.FechaSeleccionada & "')"
+                    If fec_valorDesde.Texto <> "" Then
+                        str_and_texto_or = str_and_texto_or & " or (id_atributo= " & CInt(lbl_atributo.Text) & " and equipoAtributo>='" & fec_valorDesde.FechaSeleccionada & "')"
                         dtw_atributo = New samm_datos.cat_atributo(lbl_atributo.Text, samm_web.web.f_int_usuarioActual)
-                        str_and_texto = str_and_texto & "," & dtw_atributo.a_str_atributo & " > " & fec_costoDesde.FechaSeleccionada
+                        str_and_texto = str_and_texto & "," & dtw_atributo.a_str_atributo & " > " & fec_valorDesde.FechaSeleccionada
                     End If
 
                     'tomo el valor de la fecha hasta
-                    If fec_costoHasta.Texto <> "" Then
-                        str_and_texto_or = str_and_texto_or & If(fec_costoDesde.Texto <> "", " and", " or") & " (id_atributo= " & CInt(lbl_atributo.Text) & " and equipoAtributo<='" & fec_costoHasta.FechaSeleccionada & "')"
+                    If fec_valorHasta.Texto <> "" Then
+                        str_and_texto_or = str_and_texto_or & If(fec_valorDesde.Texto <> "", " and", " or") & " (id_atributo= " & CInt(lbl_atributo.Text) & " and equipoAtributo<='" & fec_valorHasta.FechaSeleccionada & "')"
                         dtw_atributo = New samm_datos.cat_atributo(lbl_atributo.Text, samm_web.web.f_int_usuarioActual)
-                        str_and_texto = str_and_texto & "," & dtw_atributo.a_str_atributo & " < " & fec_costoHasta.FechaSeleccionada
+                        str_and_texto = str_and_texto & "," & dtw_atributo.a_str_atributo & " < " & fec_valorHasta.FechaSeleccionada
 
                     End If
 

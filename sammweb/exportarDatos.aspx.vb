@@ -76,7 +76,7 @@ Partial Class forms_general_exportarDatos
 
     Private Sub s_exportarAuditoria()
         Dim dtt_auditoria As DataTable = Nothing
-        Dim dtt_tablas As String = samm_logica.Miscelanea.f_str_campoToComas(capadatos.samm_datos.tablas.f_dtt_tablas(TriState.UseDefault), "tabla", ",")
+        Dim str_tablas As String = samm_logica.Miscelanea.f_str_campoToComas(capadatos.samm_datos.tablas.f_dtt_tablas(TriState.UseDefault), "tabla", ",")
         Dim rm As New ResourceManager("Resources.res_tituloPagina", System.Reflection.Assembly.Load("App_GlobalResources"))
         Dim dtt_auditoriaDescendente As DataTable = Nothing
         Dim desc As String = ""
@@ -98,52 +98,52 @@ Partial Class forms_general_exportarDatos
                 dtt_auditoriaDescendente.Columns.Add("usuarioCreo", GetType(String))
                 dtt_auditoriaDescendente.Columns.Add("usuarioModifico", GetType(String))
 
-                For Each str_campos As String In dtt_tablas.Split(",")
+                For Each str_tabla As String In str_tablas.Split(",")
                     Select Case CInt(Request.QueryString("op"))
                         Case 0
-                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_campos, 0, desc)
+                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_tabla, 0, desc)
                             For Each dtr As DataRow In dtt_auditoria.Rows
-                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_campos.Replace(".", "_"))
+                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_tabla.Replace(".", "_"))
                                 dtr("tipoOperacion") = f_str_textoDesdeArchivoRecurso("res_controles", "adicion")
-                                dtr("tablaconsulta") = str_campos
+                                dtr("tablaconsulta") = str_tabla
                             Next
                             dtt_auditoriaDescendente.Merge(dtt_auditoria)
                         Case 1
-                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_campos, 1, desc)
+                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_tabla, 1, desc)
                             For Each dtr As DataRow In dtt_auditoria.Rows
-                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_campos.Replace(".", "_"))
+                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_tabla.Replace(".", "_"))
                                 dtr("tipoOperacion") = f_str_textoDesdeArchivoRecurso("res_controles", "edicion")
-                                dtr("tablaconsulta") = str_campos
+                                dtr("tablaconsulta") = str_tabla
                             Next
                             dtt_auditoriaDescendente.Merge(dtt_auditoria)
                         Case 2
-                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_campos, 2, desc)
+                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_tabla, 2, desc)
                             For Each dtr As DataRow In dtt_auditoria.Rows
-                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_campos.Replace(".", "_"))
+                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_tabla.Replace(".", "_"))
                                 dtr("tipoOperacion") = f_str_textoDesdeArchivoRecurso("res_controles", "eliminacion")
-                                dtr("tablaconsulta") = str_campos
+                                dtr("tablaconsulta") = str_tabla
                             Next
                             dtt_auditoriaDescendente.Merge(dtt_auditoria)
                         Case 3
-                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_campos, 0, desc)
+                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_tabla, 0, desc)
                             For Each dtr As DataRow In dtt_auditoria.Rows
-                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_campos.Replace(".", "_"))
+                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_tabla.Replace(".", "_"))
                                 dtr("tipoOperacion") = f_str_textoDesdeArchivoRecurso("res_controles", "adicion")
-                                dtr("tablaconsulta") = str_campos
+                                dtr("tablaconsulta") = str_tabla
                             Next
                             dtt_auditoriaDescendente.Merge(dtt_auditoria)
-                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_campos, 1, desc)
+                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_tabla, 1, desc)
                             For Each dtr As DataRow In dtt_auditoria.Rows
-                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_campos.Replace(".", "_"))
+                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_tabla.Replace(".", "_"))
                                 dtr("tipoOperacion") = f_str_textoDesdeArchivoRecurso("res_controles", "edicion")
-                                dtr("tablaconsulta") = str_campos
+                                dtr("tablaconsulta") = str_tabla
                             Next
                             dtt_auditoriaDescendente.Merge(dtt_auditoria)
-                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_campos, 2, desc)
+                            dtt_auditoria = samm_logica.Auditoria.f_dtt_obtenerResultados(m_str_filtro, str_tabla, 2, desc)
                             For Each dtr As DataRow In dtt_auditoria.Rows
-                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_campos.Replace(".", "_"))
+                                dtr("tabla") = f_str_textoDesdeArchivoRecurso("res_tituloPagina", "forms_" + str_tabla.Replace(".", "_"))
                                 dtr("tipoOperacion") = f_str_textoDesdeArchivoRecurso("res_controles", "eliminacion")
-                                dtr("tablaconsulta") = str_campos
+                                dtr("tablaconsulta") = str_tabla
                             Next
                             dtt_auditoriaDescendente.Merge(dtt_auditoria)
                     End Select
